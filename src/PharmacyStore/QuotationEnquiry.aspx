@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="QuotationEnquiry.aspx.vb" Inherits="PharmacyStore_QuotationEnquiry" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="QuotationEnquiry.aspx.vb" Inherits="PharmacyStore_QuotationEnquiry" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 <html xmlns="http://www.w3.org/1999/xhtml">
@@ -171,7 +171,8 @@
                                                             tabindex="0" onfocus="this.select();" />
                                                     </td>
                                                     <td style="padding-left: 2%;">
-                                                        <select id="cmbQtyType" runat="server" style="width: 75%;" class="Mandatory">
+                                                        <select id="cmbQtyType" runat="server" style="width: 75%;" class="Mandatory"
+                                                            DataSource='<%# New ListItem() {New ListItem("No", "N"), New ListItem("Box", "B"), New ListItem("Pack", "P")} %>' DataTextField="Text" DataValueField="Value">
                                                             <option value="N">No</option>
                                                             <option value="B">Box</option>
                                                             <option value="P">Pack</option>

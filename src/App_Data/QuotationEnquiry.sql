@@ -1,0 +1,49 @@
+-- Tables of the Quotation Enquiry page, with sample data for a new user.
+CREATE TABLE IF NOT EXISTS supplier (
+    SU_CODE VARCHAR(10) NOT NULL PRIMARY KEY,
+    SUC_NAME VARCHAR(100) NOT NULL,
+    ST_CODE VARCHAR(10) NOT NULL
+);
+CREATE TABLE IF NOT EXISTS item (
+    IT_CODE VARCHAR(10) NOT NULL PRIMARY KEY,
+    ITC_DESC VARCHAR(200) NOT NULL
+);
+CREATE TABLE IF NOT EXISTS inventorysettings (
+    MH_CODE VARCHAR(10) NOT NULL PRIMARY KEY,
+    HON_DECIMAL INT
+);
+CREATE TABLE IF NOT EXISTS quotenquirymast (
+    QEC_SLNO INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+    QE_NO CHAR(6) NOT NULL,
+    QED_DATE DATE NOT NULL,
+    ST_CODE VARCHAR(10) NOT NULL,
+    SU_CODE VARCHAR(10) NOT NULL,
+    MH_CODE VARCHAR(10),
+    US_CODE VARCHAR(20),
+    QEC_REMARKS VARCHAR(1000),
+    QEC_CANCEL CHAR(1) NOT NULL DEFAULT 'N',
+    QEC_EDITREASON VARCHAR(50),
+    QEC_CANCELREASON VARCHAR(50)
+);
+CREATE TABLE IF NOT EXISTS quotenquirydtls (
+    QEC_SLNO INT NOT NULL,
+    QDN_SLNO INT NOT NULL,
+    IT_CODE VARCHAR(10) NOT NULL,
+    QDN_QTY DECIMAL(15,3) NOT NULL,
+    QDC_PURTYPE CHAR(1) NOT NULL,
+    QEC_CANCEL CHAR(1) NOT NULL DEFAULT 'N',
+    PRIMARY KEY (QEC_SLNO, QDN_SLNO)
+);
+
+INSERT IGNORE INTO supplier VALUES
+    ('SU001', 'Medline Distributors', 'ST01'),
+    ('SU002', 'Carewell Pharma Agencies', 'ST01'),
+    ('SU003', 'Sunrise Surgicals', 'ST01'),
+    ('SU004', 'Northside Medical Supplies', 'ST02');
+INSERT IGNORE INTO item VALUES
+    ('IT001', 'Paracetamol 500mg Tablet'),
+    ('IT002', 'Amoxicillin 250mg Capsule'),
+    ('IT003', 'Cetirizine 10mg Tablet'),
+    ('IT004', 'Normal Saline 500ml'),
+    ('IT005', 'Surgical Gloves Size 7');
+INSERT IGNORE INTO inventorysettings VALUES ('HO01', 2);
