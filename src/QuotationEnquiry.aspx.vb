@@ -325,6 +325,13 @@ Partial Class PharmacyStore_QuotationEnquiry
         Me.txtReason.Value = ""
         fillItemRepeater()
     End Sub
+    Protected Sub btnPrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnPrint.Click
+        _genFun.RunScript(Me, "window.print();", True)
+        _genFun.RunScript(Me, "SetDatatable();", False)
+    End Sub
+    Protected Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
+        Response.Redirect("~/SignIn.aspx", False)
+    End Sub
     Protected Sub btnEnqCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnEnqCancel.Click
         Me.DivReasonDialog.Visible = True
         Me.BtnSaveEdit.Visible = False

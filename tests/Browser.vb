@@ -11,7 +11,10 @@ Public Class Browser
 
     Public Sub New(Optional ByVal signIn As Boolean = True)
         client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer, .AllowAutoRedirect = False})
-        If signIn Then Open("SignIn.aspx")
+        If signIn Then
+            Open("SignIn.aspx")
+            Click("signin")
+        End If
     End Sub
 
     Public Sub Open(ByVal path As String)

@@ -36,7 +36,9 @@ Public Class QuotationEnquiryTests
     Public Sub OpenScreen()
         Dim b As New Browser(False)
         b.Open(Page)
-        Assert.Equal("/SignIn.aspx", b.Visited(1))
+        Assert.Equal("/SignIn.aspx", b.Visited.Last())
+        b.Click("signin")
+        Assert.Equal("/" & Page, b.Visited.Last())
         Assert.Matches("^\d{6}$", b.Value("txtenqNo"))
         Assert.Equal(Date.Today.ToString("dd/MM/yyyy"), b.Value("txtEnqDate"))
         Assert.Equal({"SU003", "SU002", "SU001"}.OrderBy(Function(s) s), b.Names("hdnSupCode").Select(Function(n) b.Fields(n)).OrderBy(Function(s) s))
@@ -206,5 +208,20 @@ Public Class QuotationEnquiryTests
         Assert.Equal("", b.Value("txtremarks"))
         Assert.Empty(b.Cells("ItemClass"))
         Assert.Empty(b.Names("btnEnqCancel"))
+    End Sub
+
+    <Fact>
+    Public Sub PrintShownEnquiry()
+        Dim b = SavedEnquiry("SU002")
+        b.Click("btnPrint")
+        Assert.Contains("window.print();", b.Html)
+        Assert.Equal(2, b.Cells("ItemClass").Count)
+    End Sub
+
+    <Fact>
+    Public Sub CloseLeavesScreen()
+        Dim b As New Browser
+        b.Click("btnCancel")
+        Assert.Equal("/SignIn.aspx", b.Visited.Last())
     End Sub
 End Class
