@@ -15,6 +15,7 @@ install() {
         apt-get update
         DEBIAN_FRONTEND=noninteractive apt-get install -y $need
     fi
+    (cd "$here/src" && npm ci --no-audit --no-fund)
 }
 
 start() {

@@ -224,4 +224,16 @@ Public Class QuotationEnquiryTests
         b.Click("btnCancel")
         Assert.Equal("/SignIn.aspx", b.Visited.Last())
     End Sub
+
+    <Fact>
+    Public Sub LookupAnswersItemsAndTheStoresSuppliers()
+        Const Lookup As String = "PharmacyStore/PharmacyStoreAjaxRequest.aspx?ReqType="
+        Dim b As New Browser
+        b.Open(Lookup & "INPN_GetPurchaseorderMedicineDetails&Word=tab")
+        Assert.Equal("[{""code"":""IT003"",""name"":""Cetirizine 10mg Tablet""},{""code"":""IT001"",""name"":""Paracetamol 500mg Tablet""}]", b.Html)
+        b.Open(Lookup & "INPN_GetStoreSupplierDetails&Word=med")
+        Assert.Equal("[{""code"":""SU001"",""name"":""Medline Distributors""}]", b.Html)
+        b.Open(Lookup & "INPN_GetPurchaseorderMedicineDetails&Word=zzz")
+        Assert.Equal("[]", b.Html)
+    End Sub
 End Class

@@ -34,6 +34,16 @@ Namespace Cylaza.Mediware.CAS.Domain
             Return CLng(dt.Rows(0)(0)).ToString("000000")
         End Function
 
+        ' The items whose name holds the word, for the item lookup.
+        Public Function GetItemsByName(ByVal word As String) As DataTable
+            Return Fill("SELECT IT_CODE, ITC_DESC FROM item WHERE ITC_DESC LIKE CONCAT('%', @p0, '%') ORDER BY ITC_DESC LIMIT 20", word)
+        End Function
+
+        ' The store's suppliers whose name holds the word, for the supplier lookup.
+        Public Function GetSupplierByName(ByVal stCode As String, ByVal word As String) As DataTable
+            Return Fill("SELECT SU_CODE, SUC_NAME FROM supplier WHERE ST_CODE = @p0 AND SUC_NAME LIKE CONCAT('%', @p1, '%') ORDER BY SUC_NAME LIMIT 20", stCode, word)
+        End Function
+
         Public Function GetAllSupplier(ByVal stCode As String) As DataTable
             Return Fill("SELECT SU_CODE, SUC_NAME FROM supplier WHERE ST_CODE = @p0 ORDER BY SUC_NAME", stCode)
         End Function

@@ -5,22 +5,43 @@
 <head id="head" runat="server">
     <title>Quotation Enquiry</title>
 
-    <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet"
+    <link href="../node_modules/jquery-ui/dist/themes/cupertino/jquery-ui.min.css" rel="stylesheet"
         type="text/css" />
     <link href="../jqueryui/css/listbox.css" rel="stylesheet" />
+    <script src="../node_modules/jquery/dist/jquery.min.js"></script>
+    <script src="../node_modules/jquery-ui/dist/jquery-ui.min.js"></script>
     <script src="../jqueryui/js/listbox.js"></script>
+    <script src="../js/Common.js"></script>
     
     <link rel="stylesheet" type="text/css" href="../css/EMRStyle.css" />
     <link rel="stylesheet" type="text/css" href="../css/EMRPatientRecord.css" />
     <script type="text/javascript">
-        window.onload = function () {
-           
-            if ('<%=Request("DoCode")%>';
-                switch (sId) {
+        // The lookup's request URL (listbox.js) for the field sId and the typed word sCurWord; none for other fields.
+        // Mono numbers the ids inside a repeater (RptItemEntry_ctl03_txtitem): the numbers are left out.
+        function GetRequestUrl(sId, sCurWord) {
+            var RequestUrl = "";
+                switch (sId.replace(/_ctl\d+/g, "")) {
                     case "RptItemEntry_txtitem":
-                        RequestUrl = "PharmacyStoreAjaxRequest.aspx?ReqType=INPN_GetPurchaseorderMedicineDetails&Word=" + escape(sCurWord) + "&stcode=" + '<%=Session("StoreCounter")%>' + "&ADate=" + document.getElementById('txtdate').value + "&ForType=" + document.getElementById('radfor').value + "&conacc=" + document.getElementById('hdnconacc').value;
+                        RequestUrl = "PharmacyStoreAjaxRequest.aspx?ReqType=INPN_GetPurchaseorderMedicineDetails&Word=" + escape(sCurWord) + "&stcode=" + '<%=Session("StoreCounter")%>';
+                        break;
+                    case "txtSupplierName":
+                        RequestUrl = "PharmacyStoreAjaxRequest.aspx?ReqType=INPN_GetStoreSupplierDetails&Word=" + escape(sCurWord);
+                        break;
             }
+            return RequestUrl;
+        }
 
+        // Binds the tables' behaviour again after each load and partial postback: Select All ticks or unticks every supplier.
+        function SetDatatable() {
+            $('.SelAll input').off('click.selall').on('click.selall', function () {
+                $('.chkboxClass input:enabled').prop('checked', this.checked);
+            });
+        }
+
+        // Marks the clicked row of the search list and keeps its enquiry for Select.
+        function GetSlno(row) {
+            $(row).css('background', '#dac68d').siblings().css('background', '');
+            $('#hidqueslno').val($(row).find('input[id*=hidqueslno]').val());
         }
              
 

@@ -1,0 +1,1 @@
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="PharmacyStoreAjaxRequest.aspx.vb" Inherits="PharmacyStore_PharmacyStoreAjaxRequest" %>
