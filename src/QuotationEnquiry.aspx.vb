@@ -18,7 +18,7 @@ Partial Class PharmacyStore_QuotationEnquiry
                 FillSupplier()
                 fillItemRepeater()
             End If
-            _genFun.RunScript(Me, "$('#divQuotationEnquiry').css({ height: $(window).height() -( $('.TitleDisplay').height()+30)+ 'px' });", False)
+            _genFun.RunScript(Me, "$('#divQuotationEnquiry').css({ height: $(window).height() -( ($('.TitleDisplay').height() || 0)+30)+ 'px' });", False)
         Catch ex As Exception
             Dim _genfn As New GenFunction
             _genfn.AddToLogFile("Method : " + System.Reflection.MethodInfo.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
