@@ -84,8 +84,9 @@ Public Class Browser
         Fields(code.Replace("$hdnSupCode", "$chkRoWSelect")) = "on"
     End Sub
 
-    ' Clicks the index-th control of that id (a button, image button or server-side input button).
-    Public Sub Click(ByVal id As String, Optional ByVal index As Integer = -1)
+    ' Clicks the index-th control of that id (a button, image button or server-side input button); partialPostback posts it
+    ' as the UpdatePanel's partial postback, whose answer (Html) is then the panel's update, not a page.
+    Public Sub Click(ByVal id As String, Optional ByVal index As Integer = -1, Optional ByVal partialPostback As Boolean = False)
         Dim ids = Names(id)
         Dim name = If(index < 0, ids.Last(), ids(index))
         Dim form As New Dictionary(Of String, String)(Fields)
@@ -98,7 +99,14 @@ Public Class Browser
             Case Else
                 form(name) = Regex.Match(Html, "name=""" & Regex.Escape(name) & """[^>]*value=""([^""]*)""").Groups(1).Value
         End Select
-        Send(New HttpRequestMessage(HttpMethod.Post, url) With {.Content = New FormUrlEncodedContent(form)})
+        Dim request As New HttpRequestMessage(HttpMethod.Post, url)
+        If partialPostback Then
+            form("ScriptManager1") = "UpdatePanel1|" & name
+            form("__ASYNCPOST") = "true"
+            request.Headers.Add("X-MicrosoftAjax", "Delta=true")
+        End If
+        request.Content = New FormUrlEncodedContent(form)
+        Send(request)
     End Sub
 
     ' The text of each row of that class: the item lines (ItemClass) or the search list's rows (TableData).

@@ -10,12 +10,18 @@ Public Class QuotationEnquiryTests
         b.Click("imgAdd")
     End Sub
 
-    ' A new form with remarks, the suppliers ticked and two lines, saved.
-    Private Shared Function SavedEnquiry(ParamArray suppliers() As String) As Browser
+    ' A new form with two lines.
+    Private Shared Function TwoLines() As Browser
         Dim b As New Browser
-        b.Type("txtremarks", "Monthly stock")
         AddLine(b, "IT001", "Paracetamol 500mg Tablet", "10")
         AddLine(b, "IT002", "Amoxicillin 250mg Capsule", "4", "B")
+        Return b
+    End Function
+
+    ' A new form with remarks, the suppliers ticked and two lines, saved.
+    Private Shared Function SavedEnquiry(ParamArray suppliers() As String) As Browser
+        Dim b = TwoLines()
+        b.Type("txtremarks", "Monthly stock")
         For Each su In suppliers
             b.Tick(su)
         Next
@@ -71,10 +77,16 @@ Public Class QuotationEnquiryTests
     End Sub
 
     <Fact>
-    Public Sub EditLineReplacesItInPlace()
+    Public Sub WarningRunsAfterPartialPostback()
         Dim b As New Browser
-        AddLine(b, "IT001", "Paracetamol 500mg Tablet", "10")
-        AddLine(b, "IT002", "Amoxicillin 250mg Capsule", "4", "B")
+        b.Click("imgAdd", partialPostback:=True)
+        Assert.Contains("|scriptStartupBlock|ScriptContentNoTags|ShowError('Warning','Item cannot be blank');|", b.Html)
+        Assert.Contains("|scriptStartupBlock|ScriptContentNoTags|SetDatatable();|", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub EditLineReplacesItInPlace()
+        Dim b = TwoLines()
         b.Click("imgedit", 0)
         Assert.Equal("Paracetamol 500mg Tablet", b.Value("txtitem"))
         Assert.Equal("10.00", b.Value("txtqty"))
@@ -86,9 +98,7 @@ Public Class QuotationEnquiryTests
 
     <Fact>
     Public Sub DeleteLine()
-        Dim b As New Browser
-        AddLine(b, "IT001", "Paracetamol 500mg Tablet", "10")
-        AddLine(b, "IT002", "Amoxicillin 250mg Capsule", "4", "B")
+        Dim b = TwoLines()
         b.Click("imgDelete", 0)
         Assert.Equal({"1 Amoxicillin 250mg Capsule 4.00 Box"}, b.Cells("ItemClass"))
     End Sub
