@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # ./run.sh test   installs what is missing, builds, starts MariaDB and the site, runs the tests, stops what it started
 # ./run.sh start  the same up to a running site on http://127.0.0.1:8080/ (./run.sh stop stops it)
-set -eu
+set -euo pipefail
 here=$(cd "$(dirname "$0")" && pwd)
 state=$here/run
 mkdir -p "$state"
@@ -57,8 +57,12 @@ case "${1:-}" in
     start) start && echo "site: http://127.0.0.1:8080/SignIn.aspx" ;;
     stop) stop ;;
     test)
-        trap stop EXIT
+        trap 'stop >/dev/null 2>&1' EXIT
         start
-        dotnet test "$here/tests/Tests.vbproj" -nologo ;;
+        rc=0
+        dotnet test "$here/tests/Tests.vbproj" -nologo | tee "$state/test.log" || rc=$?
+        # the totals as a plain closing line
+        sed -n 's/.*Failed: *\([0-9]*\), Passed: *\([0-9]*\).*/\2 passed, \1 failed/p' "$state/test.log"
+        exit $rc ;;
     *) echo "usage: $0 start|stop|test" >&2; exit 2 ;;
 esac
