@@ -24,8 +24,8 @@
     }
 
     function show(input, items) {
-        list.empty();
         if (!items.length) { hide(); return; }
+        list.empty();
         $.each(items, function (i, item) {
             $('<li></li>').text(item.name).data(item).appendTo(list);
         });
