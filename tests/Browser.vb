@@ -105,7 +105,9 @@ Public Class Browser
             form("__ASYNCPOST") = "true"
             request.Headers.Add("X-MicrosoftAjax", "Delta=true")
         End If
-        request.Content = New FormUrlEncodedContent(form)
+        ' FormUrlEncodedContent refuses values over 65519 characters, which a long list's view state passes
+        request.Content = New StringContent(String.Join("&", form.Select(Function(f) WebUtility.UrlEncode(f.Key) & "=" & WebUtility.UrlEncode(f.Value))),
+                                           Text.Encoding.UTF8, "application/x-www-form-urlencoded")
         Send(request)
     End Sub
 
