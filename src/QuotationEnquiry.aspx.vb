@@ -20,8 +20,7 @@ Partial Class PharmacyStore_QuotationEnquiry
             End If
             _genFun.RunScript(Me, "$('#divQuotationEnquiry').css({ height: $(window).height() -( ($('.TitleDisplay').height() || 0)+30)+ 'px' });", False)
         Catch ex As Exception
-            Dim _genfn As New GenFunction
-            _genfn.AddToLogFile("Method : " + System.Reflection.MethodInfo.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFun.AddToLogFile("Method : " + System.Reflection.MethodInfo.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
 
@@ -159,7 +158,6 @@ Partial Class PharmacyStore_QuotationEnquiry
     End Sub
 
     Protected Sub RptItemEntry_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.RepeaterCommandEventArgs) Handles RptItemEntry.ItemCommand
-        Dim gen As New GenFunction
         Try
             Dim dt As New DataTable
             Dim dr As DataRow
@@ -179,15 +177,15 @@ Partial Class PharmacyStore_QuotationEnquiry
                 Case "AddRow"
                     With RptItemEntry.Controls(RptItemEntry.Controls.Count - 1).Controls(0)
                         If CType(.FindControl("txtitem"), HtmlInputText).Value.Trim.Length = 0 Then
-                            gen.RunScript(Me, "ShowError('Warning','Item cannot be blank');", True)
+                            _genFun.RunScript(Me, "ShowError('Warning','Item cannot be blank');", True)
                             CType(.FindControl("txtitem"), HtmlInputText).Focus()
-                            gen.RunScript(Me, "SetDatatable();", True)
+                            _genFun.RunScript(Me, "SetDatatable();", True)
                             Exit Sub
                         End If
                         If CType(.FindControl("txtqty"), HtmlInputText).Value.Trim.Length = 0 Then
-                            gen.RunScript(Me, "ShowError('Warning','Qty cannot be blank');", True)
+                            _genFun.RunScript(Me, "ShowError('Warning','Qty cannot be blank');", True)
                             CType(.FindControl("txtqty"), HtmlInputText).Focus()
-                            gen.RunScript(Me, "SetDatatable();", True)
+                            _genFun.RunScript(Me, "SetDatatable();", True)
                             Exit Sub
                         End If
                     End With
@@ -211,7 +209,7 @@ Partial Class PharmacyStore_QuotationEnquiry
                         dr("Slno") = RCnt + 1
 
                         If dt.Select("IT_CODE='" & CType(.FindControl("hiditcode"), HtmlInputHidden).Value & "'").Count <> 0 And Me.hdnEditMode.Value.Trim <> "E" Then
-                            gen.RunScript(Me, "ShowError('Warning','Item Duplicate ');", False)
+                            _genFun.RunScript(Me, "ShowError('Warning','Item Duplicate ');", False)
                             CType(.FindControl("txtItem"), HtmlInputText).Focus()
                             Exit Sub
                         ElseIf dt.Select("Slno='" & CType(.FindControl("hidItemSlno"), HtmlInputHidden).Value.Trim & "'").Count <> 0 And Me.hdnEditMode.Value = "E" Then
@@ -276,13 +274,13 @@ Partial Class PharmacyStore_QuotationEnquiry
                         End If
                     Next
                     RptItemEntry.Controls(RptItemEntry.Controls.Count - 1).Controls(0).FindControl("txtitem").Focus()
-                    gen.RunScript(Me, "SetDatatable();", False)
+                    _genFun.RunScript(Me, "SetDatatable();", False)
             End Select
         Catch ex As Exception
-            gen.RunScript(Me, "ShowError('Warning','Unable to add/update item');", True)
-            gen.AddToLogFile("Method : " + System.Reflection.MethodInfo.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFun.RunScript(Me, "ShowError('Warning','Unable to add/update item');", True)
+            _genFun.AddToLogFile("Method : " + System.Reflection.MethodInfo.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
-        gen.RunScript(Me, "SetDatatable();", False)
+        _genFun.RunScript(Me, "SetDatatable();", False)
     End Sub
     Protected Sub btnView_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnView.Click
         Me.divQuEntry.Visible = False
@@ -394,7 +392,6 @@ Partial Class PharmacyStore_QuotationEnquiry
     Private Sub SaveFunction()
         Try
             Dim objQuotationEnquiryDto As New QuotationEnquiryDto()
-            Dim _PharmacyStoreBLL As New PharmacyStoreBLL
             Dim itemList As List(Of QuotationEnquiryDtlsDto)
             Dim masterlist As List(Of QuotationEnquiryMstDto)
             Dim EnqId As String
