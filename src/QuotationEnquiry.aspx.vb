@@ -164,7 +164,7 @@ Partial Class PharmacyStore_QuotationEnquiry
             Dim RCnt As Integer = 0
             Dim SlNo As Integer = 0
             Dim i As Integer
-            Dim IGCode As Integer = 0
+            Dim EditRowFound As Integer = 0
 
             dt.Columns.Add("Slno")
             dt.Columns.Add("IT_CODE")
@@ -214,7 +214,7 @@ Partial Class PharmacyStore_QuotationEnquiry
                             Exit Sub
                         ElseIf dt.Select("Slno='" & CType(.FindControl("hidItemSlno"), HtmlInputHidden).Value.Trim & "'").Count <> 0 And Me.hdnEditMode.Value = "E" Then
                             Me.hdnEditMode.Value = "0"
-                            IGCode = 1
+                            EditRowFound = 1
                             dr = dt.Select("Slno='" & CType(.FindControl("hidItemSlno"), HtmlInputHidden).Value.Trim & "'").FirstOrDefault
                         Else
                             dr("Slno") = RCnt + 1
@@ -225,7 +225,7 @@ Partial Class PharmacyStore_QuotationEnquiry
                         dr("ITC_PURTYPE") = CType(.FindControl("cmbQtyType"), HtmlSelect).Value
                         dr("qtyType") = CType(.FindControl("cmbQtyType"), HtmlSelect).Items(CType(.FindControl("cmbQtyType"), HtmlSelect).SelectedIndex).Text
                         SlNo = dr("Slno")
-                        If IGCode <> 1 Then dt.Rows.Add(dr)
+                        If EditRowFound <> 1 Then dt.Rows.Add(dr)
                         dt.AcceptChanges()
                         RptItemEntry.DataSource = dt
                         RptItemEntry.DataBind()
@@ -413,14 +413,14 @@ Partial Class PharmacyStore_QuotationEnquiry
                     Exit Sub
                 End If
                 supTick = False
-                For Each Sir As RepeaterItem In rptSupplier.Items
-                    If CType(Sir.FindControl("chkRoWSelect"), CheckBox).Checked Then
-                        Dim objPurOrdMstDto As New QuotationEnquiryMstDto()
-                        With objPurOrdMstDto
+                For Each supplierItem As RepeaterItem In rptSupplier.Items
+                    If CType(supplierItem.FindControl("chkRoWSelect"), CheckBox).Checked Then
+                        Dim objQuotationEnquiryMstDto As New QuotationEnquiryMstDto()
+                        With objQuotationEnquiryMstDto
                             .qec_slno = Me.hidqueslno.Value.Trim
                             .qe_no = Me.txtenqNo.Value.Trim
                             .st_code = CStr(Session("StoreCounter"))
-                            .su_code = CType(Sir.FindControl("hdnSupCode"), HtmlInputHidden).Value.Trim
+                            .su_code = CType(supplierItem.FindControl("hdnSupCode"), HtmlInputHidden).Value.Trim
                             .qec_remarks = Me.txtremarks.Value.Trim.Replace("'", "")
                             .us_code = CStr(Session("UserCode"))
                             .mh_code = CStr(Session("HoCode"))
@@ -428,7 +428,7 @@ Partial Class PharmacyStore_QuotationEnquiry
                             .editreason = Me.txtReason.Value.Trim.Replace("'", "")
                         End With
                         supTick = True
-                        masterlist.Add(objPurOrdMstDto)
+                        masterlist.Add(objQuotationEnquiryMstDto)
                     End If
                 Next
                 .masterlist = masterlist
@@ -439,14 +439,14 @@ Partial Class PharmacyStore_QuotationEnquiry
                     Exit Sub
                 End If
                 For Each item As RepeaterItem In RptItemEntry.Items
-                    Dim objPurOrdDtlsDto As New QuotationEnquiryDtlsDto()
-                    With objPurOrdDtlsDto
+                    Dim objQuotationEnquiryDtlsDto As New QuotationEnquiryDtlsDto()
+                    With objQuotationEnquiryDtlsDto
                         .it_code = CType(item.FindControl("hiditcode"), HtmlInputHidden).Value.Trim
                         .qdc_purtype = CType(item.FindControl("hidpurtype"), HtmlInputHidden).Value.Trim
                         .qdn_qty = Val(CType(item.FindControl("hidqty"), HtmlInputHidden).Value.Trim)
                         .qec_cancel = "N"
                     End With
-                    itemList.Add(objPurOrdDtlsDto)
+                    itemList.Add(objQuotationEnquiryDtlsDto)
                 Next
                 .itemlist = itemList
                 If .itemlist.Count <= 0 Then
