@@ -1,4 +1,4 @@
-' The jobs of shared/JOBS.md, through the running site as a browser uses it.
+' The page's jobs, through the running site as a browser uses it.
 Public Class QuotationEnquiryTests
     Private Const Page As String = "PharmacyStore/QuotationEnquiry.aspx"
 
